@@ -422,12 +422,9 @@ wasError:
     End Sub
 
     Private Sub m_oEventDispatcher_formClose(ByRef pVal As SAPbouiCOM.IItemEvent, ByRef BubbleEvent As Boolean) Handles m_oEventDispatcher.formClose
-        Dim oForm As SAPbouiCOM.Form
-        
-        oForm = m_oApplication.Forms.Item(pVal.FormUID)
         ' The menu check is cleared only after the toolbar form has actually closed, not in the
-        ' before-action pass.
-        If oForm.UniqueID = FE_EDITOR_FORM_PANEL_UID _
+        ' before-action pass, when the client holds the form no more.
+        If pVal.FormUID = FE_EDITOR_FORM_PANEL_UID _
         And (Not pVal.BeforeAction) Then
 
             m_oApplication.Menus.Item(FE_FORM_EDITOR_MENU_UID).Checked = False
