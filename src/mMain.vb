@@ -5,7 +5,7 @@
 Module mMain
 
     ' The add-on's folder, ending in a separator.
-    Public g_sAppPath As String = AppDomain.CurrentDomain.BaseDirectory
+    Public g_sAppPath As String = IO.Path.GetDirectoryName(GetType(mMain).Assembly.Location) & IO.Path.DirectorySeparatorChar
     Private g_oAddOn As CAddOn
 
     ' Offsets from menu &HC401 of the client's commands that add a control to the design form.

@@ -22,7 +22,7 @@ Namespace SAPbouiCOM
         Public Function Item(ByVal Index As Object) As T
             If Not TypeOf Index Is String Then Return m_oList(CInt(Index))
             Item = Find(Index)
-            If Item Is Nothing Then Throw New ArgumentException(Index & " is not there.")
+            If Item Is Nothing Then Throw New ArgumentException(String.Format("No {0} has uid '{1}'.", GetType(T).Name.ToLower(), Index))
         End Function
 
         Friend Function Find(ByVal sUID As String) As T
