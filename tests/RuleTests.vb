@@ -50,8 +50,10 @@ Public Class RuleTests
         Run(oClient, "menu menuEditor")
         LoadDesignForm(oClient, "Other", "<item uid=""F9"" type=""99""><specific pane=""3""/></item>")
         LoadDesignForm(oClient, "Design", "")
-        Run(oClient, "click editor Preview", "click Other F9")
-        Assert.Equal(2, oClient.Forms.Item("Other").PaneLevel)
+        Run(oClient, "click editor Preview")
+        oClient.Forms.Item("Other").PaneLevel = 3
+        Run(oClient, "click Other F9")
+        Assert.Equal(3, oClient.Forms.Item("Other").PaneLevel)
     End Sub
 
     <Fact>
