@@ -423,7 +423,8 @@ wasError:
 
     Private Sub m_oEventDispatcher_formClose(ByRef pVal As SAPbouiCOM.IItemEvent, ByRef BubbleEvent As Boolean) Handles m_oEventDispatcher.formClose
         ' The menu check is cleared only after the toolbar form has actually closed, not in the
-        ' before-action pass, when the client holds the form no more.
+        ' before-action pass. By then the client holds the form no more, so its uid comes from the
+        ' event.
         If pVal.FormUID = FE_EDITOR_FORM_PANEL_UID _
         And (Not pVal.BeforeAction) Then
 
