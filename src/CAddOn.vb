@@ -97,7 +97,7 @@ Friend Class CAddOn
         m_oXMLDoc.selectSingleNode("Application/forms/action/form/@left").nodeValue = 0
         ' The Exit button sits 35 pixels in from the right edge, so its left is 1245 on a 1280
         ' desktop.
-        m_oXMLDoc.selectSingleNode("Application/forms/action/form/items/action/Item[@uid='Exit']/@left").nodeValue = m_oApplication.Desktop.Width - FE_FORM_EDITOR_MENU_TITLE - 10
+        m_oXMLDoc.selectSingleNode("Application/forms/action/form/items/action/Item[@uid='Exit']/@left").nodeValue = m_oApplication.Desktop.Width - 35
 
         ' Descriptions are written into the DOM before it is serialized, so they must be set
         ' before LoadBatchActions sends it.
