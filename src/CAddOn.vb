@@ -448,35 +448,35 @@ wasError:
 
             Select Case pVal.ItemUID
                 Case "Button"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Button)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Button)
                 Case "CheckBox"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_CheckBox)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_CheckBox)
                 Case "ComboBox"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_ComboBox)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_ComboBox)
                 Case "Folder"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Folder)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Folder)
                 Case "Edit"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Edit)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Edit)
                 Case "ExtEdit"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_ExtEdit)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_ExtEdit)
                 Case "OptionBtn"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_OptionBtn)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_OptionBtn)
                 Case "Static"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Static)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Static)
                 Case "Matrix"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Matrix)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Matrix)
                 Case "Grid"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Grid)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Grid)
                 Case "Picture"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Picture)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Picture)
                 Case "Rectangle"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_Rectangle)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_Rectangle)
                 Case "LinkedBtn"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_LinkedBtn)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_LinkedBtn)
                 Case "PaneCmbBox"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_PaneCmbBox)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_PaneCmbBox)
                 Case "BtnCombo"
-                    m_oApplication.ActivateMenuItem(("&HC401") + mnu_BtnCombo)
+                    m_oApplication.ActivateMenuItem(&HC401 + mnu_BtnCombo)
                 Case "New"
                     newFile()
                 Case "Open"
