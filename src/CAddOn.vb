@@ -222,7 +222,7 @@ wasError:
         Dim nForm As Integer
         Dim oForm As SAPbouiCOM.Form
         Dim sFormUID As String
-        Dim sSCR_PR_TypeName As String
+        Dim sFormTypeEx As String
 
         nForm = 0
         FindSelectedForm = ""
@@ -231,10 +231,10 @@ wasError:
             oForm = m_oApplication.Forms.Item(nForm)
             sFormUID = oForm.UniqueID
             Title = oForm.Title
-            sSCR_PR_TypeName = oForm.TypeEx
+            sFormTypeEx = oForm.TypeEx
 
             'find the addon forms
-            If sSCR_PR_TypeName = FE_FORM_EDITOR_TYPE And (oForm.Selected) Then
+            If sFormTypeEx = FE_FORM_EDITOR_TYPE And (oForm.Selected) Then
                 FindSelectedForm = sFormUID
                 Exit While
             End If
