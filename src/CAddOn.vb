@@ -437,7 +437,6 @@ wasError:
                                 ByRef BubbleEvent As Boolean) _
                                 Handles m_oEventDispatcher.itemClicked
 
-        Dim bResult As Boolean
         Dim sPath As String
 
         On Error GoTo wasException
@@ -506,7 +505,7 @@ wasError:
         ' This applies to folder clicks on every form, which is how preview folders switch panes.
         If m_oApplication.Forms.Item(pVal.FormUID).Items.Item(pVal.ItemUID).Type = SAPbouiCOM.BoFormItemTypes.it_FOLDER And pVal.Before_Action Then
 
-            bResult = FormSetPane(pVal.FormUID, pVal.ItemUID)
+            FormSetPane(pVal.FormUID, pVal.ItemUID)
         End If
 
         Exit Sub
