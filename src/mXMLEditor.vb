@@ -4,7 +4,7 @@
 ''' </summary>
 Module mXMLEditor
 
-    'sXMLNewTmpl - contains the default form template for editing form in EditMode
+    'm_sXMLEditor - contains the toolbar form for editing forms in EditMode
     Public m_sXMLEditor As String
     'Template for creating a new form in edit mode
     Public m_sXMLNewTmpl As String
