@@ -2,8 +2,8 @@ Imports System.Xml
 Imports Xunit
 
 ''' <summary>
-''' One test a job, each through the add-on as the program starts it, with the client stand-in
-''' as its host.
+''' The user's tasks, each run through the add-on as the program starts it, with the client
+''' stand-in as its host.
 ''' </summary>
 Public Class JobTests
     Private Const TOOLBAR_ITEMS As String = "Application/forms/action/form/items/action/item"

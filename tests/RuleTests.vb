@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' The rules, branches and error paths that the jobs rest on.
+''' The rules, branches and error paths behind the user's tasks.
 ''' </summary>
 Public Class RuleTests
 
